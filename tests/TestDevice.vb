@@ -1,0 +1,27 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' What the tests share: the device stand-in on a free loopback port, and a key press in a dialog.
+''' </summary>
+Module TestDevice
+    Function Start(ByVal password As String) As Integer
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Dim server As New Thread(Sub() DeviceStandIn.DeviceStandIn.Serve(listener, password)) With {.IsBackground = True}
+        server.Start()
+        Return CType(listener.LocalEndpoint, IPEndPoint).Port
+    End Function
+
+    ''' <summary>
+    ''' Types the text into the box and presses Enter, as a person at the dialog does.
+    ''' </summary>
+    Sub Answer(ByVal box As Control, ByVal text As String)
+        box.Text = text
+        GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, New Object() {New KeyEventArgs(Keys.Enter)})
+    End Sub
+End Module
