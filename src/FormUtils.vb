@@ -9,7 +9,6 @@ Public Module FormUtils
     ''' </summary>
     Public Sub CenterChildFormInOwner(ByVal child As Form, ByVal owner As Form, ByVal keepOnScreen As Boolean)
         If owner IsNot Nothing Then
-            child.StartPosition = FormStartPosition.Manual
             child.Location = New Point(owner.Left + (owner.Width - child.Width) \ 2, owner.Top + (owner.Height - child.Height) \ 2)
         End If
     End Sub

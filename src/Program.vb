@@ -18,7 +18,6 @@ Public Module Program
             MessageBox.Show("Usage: ModbusTCPDiscovery.exe HOST [PORT]")
             Exit Sub
         End If
-        Application.EnableVisualStyles()
         Dim state As New ConnectState With {.Host = args(0), .Port = If(args.Length > 1, CInt(args(1)), 23)}
         Dim view As New WaitView()
         view.InitializeStatus("Connecting", "Connecting to " & state.Host, theDelegate:=AddressOf Connect, delegateState:=state)

@@ -1,4 +1,3 @@
-Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
 
@@ -31,9 +30,8 @@ Public Class ConfigureViewTests
 
     <Fact>
     Public Sub LoginFailsWithoutAPromptAndReportsAWrongPassword()
-        Dim silent As New TcpListener(IPAddress.Loopback, 0)
-        silent.Start()
-        Dim quiet As New TelnetClient("127.0.0.1", CType(silent.LocalEndpoint, IPEndPoint).Port)
+        Dim silent As TcpListener = TestDevice.Listen()
+        Dim quiet As New TelnetClient("127.0.0.1", TestDevice.PortOf(silent))
         Assert.Throws(Of TimeoutException)(Function() quiet.Login("root", "Netsilicon", 300))
         silent.Stop()
 
@@ -43,9 +41,8 @@ Public Class ConfigureViewTests
 
     <Fact>
     Public Sub ReadTakesOutOptionRequestsAndRefusesThem()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim telnet As New TelnetClient("127.0.0.1", CType(listener.LocalEndpoint, IPEndPoint).Port)
+        Dim listener As TcpListener = TestDevice.Listen()
+        Dim telnet As New TelnetClient("127.0.0.1", TestDevice.PortOf(listener))
         Using device As TcpClient = listener.AcceptTcpClient()
             Dim stream As NetworkStream = device.GetStream()
             ' IAC DO TERMINAL-TYPE, then IAC WILL ECHO around the text.

@@ -1,4 +1,3 @@
-Imports System.Net
 Imports System.Net.Sockets
 
 Public Class ProgramTests
@@ -18,9 +17,8 @@ Public Class ProgramTests
     Public Sub TheConnectStepReportsAReachedDeviceAndOneThatIsNot()
         Assert.NotNull(ConnectTo(TestDevice.Start("Netsilicon"), IStatusView.StatusMessages.OperationSuccess).Telnet)
 
-        Dim unused As New TcpListener(IPAddress.Loopback, 0)
-        unused.Start()
-        Dim port As Integer = CType(unused.LocalEndpoint, IPEndPoint).Port
+        Dim unused As TcpListener = TestDevice.Listen()
+        Dim port As Integer = TestDevice.PortOf(unused)
         unused.Stop()
         Dim failed As Program.ConnectState = ConnectTo(port, IStatusView.StatusMessages.CommError)
         Assert.Null(failed.Telnet)

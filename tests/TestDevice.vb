@@ -10,10 +10,22 @@ Imports System.Threading
 ''' </summary>
 Module TestDevice
     Function Start(ByVal password As String) As Integer
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
+        Dim listener As TcpListener = Listen()
         Dim server As New Thread(Sub() DeviceStandIn.DeviceStandIn.Serve(listener, password)) With {.IsBackground = True}
         server.Start()
+        Return PortOf(listener)
+    End Function
+
+    ''' <summary>
+    ''' A started listener on a free loopback port.
+    ''' </summary>
+    Function Listen() As TcpListener
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Return listener
+    End Function
+
+    Function PortOf(ByVal listener As TcpListener) As Integer
         Return CType(listener.LocalEndpoint, IPEndPoint).Port
     End Function
 
