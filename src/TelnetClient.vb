@@ -55,12 +55,12 @@ Public Class TelnetClient
     ''' once the device has closed the connection and nothing is left.
     ''' </summary>
     Public Function Read() As String
-        If _client.Available = 0 Then
+        If Available = 0 Then
             ' A socket with nothing pending polls readable only once the device has closed it.
-            If _client.Client.Poll(0, SelectMode.SelectRead) AndAlso _client.Available = 0 Then Return "**DISCONNECTED**"
+            If _client.Client.Poll(0, SelectMode.SelectRead) AndAlso Available = 0 Then Return "**DISCONNECTED**"
             Return String.Empty
         End If
-        Dim data(_client.Available - 1) As Byte
+        Dim data(Available - 1) As Byte
         Dim count As Integer = _stream.Read(data, 0, data.Length)
         Dim text As New StringBuilder
         Dim i As Integer = 0
