@@ -44,7 +44,13 @@ Public Class ConfigureView
             uiResponse.Enabled = False
             Dim responseText As String = uiResponse.Text
             uiResponse.Text = ""
-            SendResponse(responseText)
+            Try
+                SendResponse(responseText)
+            Catch ex As Exception
+                ' The connection is lost, so no answer can go through; Close ends the dialog.
+                uiTelnetData.Text = ex.Message
+                uiClose.Enabled = True
+            End Try
         End If
     End Sub
 
@@ -54,12 +60,14 @@ Public Class ConfigureView
         _telnet.WriteLine(response)
         Thread.Sleep(1000)
         Dim readString As String = String.Empty
-        ' Reads until some text has arrived and no bytes remain pending; the 500 ms pause gives
-        ' the rest of a reply time to arrive between checks.
-        While String.IsNullOrEmpty(readString) Or _telnet.Available > 0
+        ' Reads until some text has arrived, or 5 s have passed without any, and no bytes remain
+        ' pending; the 500 ms pause gives the rest of a reply time to arrive between checks.
+        Dim deadline As Date = Now.AddSeconds(5)
+        While (String.IsNullOrEmpty(readString) AndAlso Now < deadline) Or _telnet.Available > 0
             readString += _telnet.Read
             Thread.Sleep(500)
         End While
+        If readString = String.Empty Then readString = "The device sent no reply."
         If readString.ToUpper.Contains("Login incorrect".ToUpper) Then
             'Press return key to get response
             _telnet.WriteLine("")

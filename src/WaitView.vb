@@ -68,13 +68,15 @@ Public Class WaitView
     End Function
     ''' <summary>
     ''' Activated fires each time the form regains focus, so the has-run flag limits the delegate to
-    ''' one run per view. The flag is read under _lock because the worker thread sets it.
+    ''' one run per view. The flag is read and set under _lock before the worker starts, so a
+    ''' second activation cannot start another worker.
     ''' </summary>
     Private Sub WaitView_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         If _delegate IsNot Nothing Then
             Dim _hasRun As Boolean
             SyncLock _lock
                 _hasRun = _delegateHasRun
+                _delegateHasRun = True
             End SyncLock
             If Not _hasRun Then
                 ' A new Thread is a foreground thread by default, so the process stays alive until

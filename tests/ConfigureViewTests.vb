@@ -58,4 +58,44 @@ Public Class ConfigureViewTests
         End Using
         listener.Stop()
     End Sub
+
+    <Fact>
+    Public Sub AnAnswerEndsWhenTheDeviceSendsNoReplyOrResetsTheConnection()
+        For Each reset As Boolean In {False, True}
+            Dim listener As TcpListener = TestDevice.Listen()
+            Dim device As TcpClient = Nothing
+            Dim server As New Thread(Sub()
+                                         device = listener.AcceptTcpClient()
+                                         Dim reader As New IO.StreamReader(device.GetStream())
+                                         For Each prompt As String In {"login: ", "Password: ", "IP address: "}
+                                             If prompt <> "login: " Then reader.ReadLine()
+                                             Dim bytes As Byte() = Text.Encoding.ASCII.GetBytes(prompt)
+                                             device.GetStream().Write(bytes, 0, bytes.Length)
+                                         Next
+                                     End Sub) With {.IsBackground = True}
+            server.Start()
+            Dim view As New ConfigureView(New TelnetClient("127.0.0.1", TestDevice.PortOf(listener)))
+            Dim thrown As Exception = Nothing
+            Dim shown As String = Nothing
+            Dim responseEnabled, closeEnabled As Boolean
+            AddHandler view.Shown, Sub()
+                                       If reset Then
+                                           device.LingerState = New LingerOption(True, 0)
+                                           device.Close()
+                                           Thread.Sleep(200)
+                                       End If
+                                       thrown = Record.Exception(Sub() TestDevice.Answer(view.Controls("uiResponse"), "10.0.0.7"))
+                                       shown = view.Controls("uiTelnetData").Text
+                                       responseEnabled = view.Controls("uiResponse").Enabled
+                                       closeEnabled = view.Controls("uiClose").Enabled
+                                       view.Close()
+                                   End Sub
+            view.ShowDialog()
+            listener.Stop()
+            Assert.Null(thrown)
+            ' A silent device leaves the answer open to send again; a lost connection enables Close.
+            Assert.Equal({Not reset, reset}, {responseEnabled, closeEnabled})
+            If Not reset Then Assert.Equal("The device sent no reply.", shown)
+        Next
+    End Sub
 End Class
