@@ -81,6 +81,7 @@ Public Class WaitViewTests
     Public Sub TheCloseBoxClosesTheViewAndALaterCloseDoesNothing()
         Dim view As New WaitView()
         Dim closingSeen As Boolean
+        Dim finished As New ManualResetEvent(False)
         view.InitializeStatus(showCancelButton:=True, theDelegate:=
             Sub(close, status, state)
                 ' What the close box does.
@@ -91,9 +92,12 @@ Public Class WaitViewTests
                 End While
                 closingSeen = status.IsClosing
                 close()
+                finished.Set()
             End Sub)
         Assert.True(view.ControlBox, "control box")
         Assert.Equal(DialogResult.Cancel, view.ShowDialog(Nothing))
+        ' The dialog ends as the close box's Close returns, before the worker has looked.
+        Assert.True(finished.WaitOne(15000), "worker finished")
         Assert.True(closingSeen, "closing")
     End Sub
 
