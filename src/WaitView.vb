@@ -211,13 +211,9 @@ Public Class WaitView
     ''' keeps running, and Refresh paints at once in case the caller then keeps the UI thread busy.
     ''' </summary>
     Public Sub ShowView() Implements IStatusView.ShowView
-        If (_owner IsNot Nothing) AndAlso TypeOf (_owner) Is Form Then
-            Dim _owningForm As Form = _owner
-
-            If _owningForm.InvokeRequired Then
-                _owningForm.Invoke(New MethodInvoker(AddressOf ShowView))
-                Exit Sub
-            End If
+        If (_owner IsNot Nothing) AndAlso _owner.InvokeRequired Then
+            _owner.Invoke(New MethodInvoker(AddressOf ShowView))
+            Exit Sub
         End If
         If InvokeRequired Then
             Me.Invoke(New MethodInvoker(AddressOf ShowView))
