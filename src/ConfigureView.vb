@@ -21,7 +21,7 @@ Public Class ConfigureView
         ' Repaint now, because the login below blocks the UI thread.
         Refresh()
         Try
-            Dim response As String = (_telnet.Login("root", "Netsilicon", 1000))
+            Dim response As String = _telnet.Login("root", "Netsilicon", 1000)
             If response.ToUpper.Contains("Login incorrect".ToUpper) Then
                 'Press return key to get response
                 _telnet.WriteLine("")
